@@ -1,6 +1,6 @@
 <%@ Page Language="VB" AutoEventWireup="false" Inherits="Promotions_Promotion_Level" %>
 <html>
-<head><title>Promotion Level</title></head>
+<head><meta charset="utf-8" /><title>Promotion Level</title></head>
 <body>
 <form id="PromotonLink" runat="server">
 <p><asp:Label ID="LangList" runat="server" /></p>
