@@ -65,7 +65,8 @@ Public Class PromotionLevelTests
         Assert.Contains("promotion_Level.aspx?action=activation&amp;PriceGroupID=" & GroupID & "&amp;ChangeActivateValue=0&amp;SubPriceGroupID=" & Active, Row(Html, Active))
         Assert.Contains(">ปิดใช้งาน</a>", Row(Html, Active))
         Assert.Contains("promotion_Level_Edit.aspx?" & Query & "&amp;PromotionLevelID=1&amp;NPromotionBaseOn=3", Row(Html, Active))
-        Assert.Contains("promotion_Level.aspx?action=delete&amp;" & Query & "&amp;NPromotionBaseOn=3", Row(Html, Active))
+        Assert.Contains("onclick=""if (!confirm(&#39;Do you want to remove promotions&#39;)) return false;", Row(Html, Active))
+        Assert.Contains("promotion_Level.aspx?action=delete&amp;" & Query & "&amp;NPromotionBaseOn=3&quot;,", Row(Html, Active))
 
         Assert.Contains("crossbl.gif", Row(Html, Inactive))
         Assert.Contains(">N/A<", Row(Html, Inactive))
@@ -78,6 +79,19 @@ Public Class PromotionLevelTests
         Assert.Contains("select_products.aspx?LinkID=" & GroupID & "&TypeID=6&EditID=1", Row(Html, Products))
         Assert.Contains(">เลือกสินค้า</a>", Row(Html, Products))
         Assert.DoesNotContain("N/A", Row(Html, Products))
+    End Sub
+
+    <Fact>
+    Public Sub RequestsGiveTheirConnectionsBack()
+        Dim Client As HttpClient = Browser(True)
+        Dim Url As String = Page & "?PriceGroupID=" & NewGroup("Connections")
+        Client.GetStringAsync(Url).Wait()
+        Const Count As String = "SELECT COUNT(*) FROM information_schema.PROCESSLIST WHERE USER='pos'"
+        Dim Before As Long = CLng(Sql(Count))
+        For i As Integer = 1 To 20
+            Client.GetStringAsync(Url).Wait()
+        Next
+        Assert.InRange(CLng(Sql(Count)), 0, Before + 1)
     End Sub
 
     <Fact>

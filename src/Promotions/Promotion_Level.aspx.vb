@@ -49,7 +49,7 @@ Partial Class Promotions_Promotion_Level
                 Strng = Util.GetCultureByLangID(CInt(Session("LangID")), objCnn)
                 Dim RootPath1 As String = System.IO.Path.GetFileName(Request.ServerVariables("SCRIPT_NAME"))
                 Dim LangName1 As String = "", strLangName As String
-                Dim objLang1 As DataTable = getProp.GetLang(LangName1, Nothing, RootPath1 & "?ID" & Request.QueryString("ID") & "&Order=" & Request.QueryString("Order") & "&GroupID=" & Request.QueryString("GroupID") & "&PriceGroupID=" & Request.QueryString("PriceGroupID") & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn"), 0, 1, -1, Request, objCnn)
+                Dim objLang1 As DataTable = getProp.GetLang(LangName1, Nothing, RootPath1 & "?ID=" & Request.QueryString("ID") & "&Order=" & Request.QueryString("Order") & "&GroupID=" & Request.QueryString("GroupID") & "&PriceGroupID=" & Request.QueryString("PriceGroupID") & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn"), 0, 1, -1, Request, objCnn)
                 strLangName = "lang" & Session("LangID").ToString
                 LangList.Text = LangName1
                 SetLanguage()
@@ -80,6 +80,8 @@ Partial Class Promotions_Promotion_Level
 
             Catch ex As Exception
                 errorMsg.InnerHtml = ex.Message
+            Finally
+                objCnn.Close()
             End Try
         Else
             updateMessage.InnerHtml = "Access Denied"
@@ -180,8 +182,9 @@ Partial Class Promotions_Promotion_Level
                 EditBtn.CommandArgument = Index.ToString
 
                 DeleteAction = "Do you want to remove promotions"
-                DeleteUrl = "promotion_Level.aspx?action=delete&PriceGroupID=" & Request.QueryString("PriceGroupID") & "&SubPriceGroupID=" & DataBinder.Eval(e.Row.DataItem, "SubPriceGroupID").ToString & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn") & """ onClick=""javascript: return confirm('" & DeleteAction & "')"""
+                DeleteUrl = "promotion_Level.aspx?action=delete&PriceGroupID=" & Request.QueryString("PriceGroupID") & "&SubPriceGroupID=" & DataBinder.Eval(e.Row.DataItem, "SubPriceGroupID").ToString & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn")
                 DeleteBtn.PostBackUrl = DeleteUrl
+                DeleteBtn.OnClientClick = "if (!confirm('" & DeleteAction & "')) return false;"
                 DeleteBtn.CommandArgument = Index.ToString
 
                 EditAction = "promotion_Level.aspx?action=activation&PriceGroupID=" & Request.QueryString("PriceGroupID") & "&ChangeActivateValue=" & DataBinder.Eval(e.Row.DataItem, "ActivePermission").ToString & "&SubPriceGroupID=" & DataBinder.Eval(e.Row.DataItem, "SubPriceGroupID").ToString & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn") & ""
