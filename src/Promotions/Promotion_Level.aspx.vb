@@ -95,11 +95,11 @@ Partial Class Promotions_Promotion_Level
 
             Dim i As Integer = 0
             Dim xmlDOM1 As New List(Of Language_Data)
-            Dim mDomc As String = "Language02.xml"
+            Dim FileName As String = "Language02.xml"
             Dim mPath As String
             mPath = Request.PhysicalApplicationPath
             mPath &= "\Resources\"
-            mPath &= mDomc
+            mPath &= FileName
             xmlDOM1 = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10001, 999, -1, CInt(Session("LangID")), mPath)
             lb99.Text = xmlDOM1.Item(0).Lang
 
@@ -138,19 +138,17 @@ Partial Class Promotions_Promotion_Level
     Protected Sub Result_RowDataBound(ByVal sender As Object, ByVal e As GridViewRowEventArgs) Handles Result.RowDataBound
         If e.Row.RowType = DataControlRowType.DataRow Then
             If Not IsDBNull(DataBinder.Eval(e.Row.DataItem, "PriceGroupID")) Then
-                Dim LinkID As New Integer
-                Dim ActivePermission As Integer = CInt(DataBinder.Eval(e.Row.DataItem, "AmountType"))
+                Dim AmountType As Integer = CInt(DataBinder.Eval(e.Row.DataItem, "AmountType"))
 
-                Dim EditAction, DeleteAction, DeleteUrl, StatusAction As String
+                Dim ActivationUrl, DeleteAction, DeleteUrl, SettingLink As String
                 Dim ActiveBtn As LinkButton = CType(e.Row.Cells(0).FindControl("lbnActivePro"), LinkButton)
                 Dim DeleteBtn As ImageButton = CType(e.Row.Cells(0).FindControl("LnkDeleted"), ImageButton)
                 Dim EditBtn As ImageButton = CType(e.Row.Cells(0).FindControl("LnkEdit"), ImageButton)
 
                 Dim Status As Label = CType(e.Row.Cells(0).FindControl("lbStatus"), Label)
 
-                Dim InStock As Label = CType(e.Row.Cells(0).FindControl("lbPromoSetting"), Label)
-                LinkID = 0
-                LinkID = CInt(DataBinder.Eval(e.Row.DataItem, "Activated"))
+                Dim PromoSetting As Label = CType(e.Row.Cells(0).FindControl("lbPromoSetting"), Label)
+                Dim Activated As Integer = CInt(DataBinder.Eval(e.Row.DataItem, "Activated"))
 
                 If IsDate(DataBinder.Eval(e.Row.DataItem, "PriceToDate")) Then 'ถ้าเป็นชนิดวันที่ซึ่งแสดงถึงว่า เป็นโปรโมชั่นแบบกำหนดระยะเวลา
                     Dim ToDate As Date = CType(DataBinder.Eval(e.Row.DataItem, "PriceToDate"), Date)
@@ -160,22 +158,22 @@ Partial Class Promotions_Promotion_Level
                     If ToDate < Today.Date Then 'check ค่าวันที่หาก น้อยกว่า วันที่ปัจจุบัน
                         Status.ForeColor = Color.Red
                         Status.Text = "Expired"
-                    ElseIf LinkID = 1 Then
+                    ElseIf Activated = 1 Then
                         Status.Text = "<img src=""../Images/checkbl.gif"" />"
-                    ElseIf LinkID = 0 Then
+                    ElseIf Activated = 0 Then
                         Status.Text = "<img src=""../Images/crossbl.gif"" />"
                     End If
-                ElseIf LinkID = 1 Then
+                ElseIf Activated = 1 Then
                     Status.Text = "<img src=""../Images/checkbl.gif"" />"
-                ElseIf LinkID = 0 Then
+                ElseIf Activated = 0 Then
                     Status.Text = "<img src=""../Images/crossbl.gif"" />"
                 End If
 
-                If ActivePermission = 100 Or ActivePermission = 0 Then 'ถ้าไม่ระบุ ,Normal Price
-                    InStock.Text = "N/A"
-                ElseIf ActivePermission = 4 Then
-                    StatusAction = "<a href=""JavaScript: newWindow = window.open( '../Promotions/select_products.aspx?LinkID=" & DataBinder.Eval(e.Row.DataItem, "PriceGroupID").ToString & "&TypeID=6&EditID=1', '', 'width=700,height=550,toolbar=0,location=0,directories=0,status=0,menuBar=0,scrollBars=1,resizable=1' ); newWindow.focus()"">" & lb5.Text & "</a>"
-                    InStock.Text = StatusAction
+                If AmountType = 100 Or AmountType = 0 Then 'ถ้าไม่ระบุ ,Normal Price
+                    PromoSetting.Text = "N/A"
+                ElseIf AmountType = 4 Then
+                    SettingLink = "<a href=""JavaScript: newWindow = window.open( '../Promotions/select_products.aspx?LinkID=" & DataBinder.Eval(e.Row.DataItem, "PriceGroupID").ToString & "&TypeID=6&EditID=1', '', 'width=700,height=550,toolbar=0,location=0,directories=0,status=0,menuBar=0,scrollBars=1,resizable=1' ); newWindow.focus()"">" & lb5.Text & "</a>"
+                    PromoSetting.Text = SettingLink
                 End If
 
                 EditBtn.PostBackUrl = "promotion_Level_Edit.aspx?PriceGroupID=" & Request.QueryString("PriceGroupID") & "&SubPriceGroupID=" & DataBinder.Eval(e.Row.DataItem, "SubPriceGroupID").ToString & "&PromotionLevelID=" & DataBinder.Eval(e.Row.DataItem, "PromotionLevelID").ToString & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn")
@@ -187,12 +185,12 @@ Partial Class Promotions_Promotion_Level
                 DeleteBtn.OnClientClick = "if (!confirm('" & DeleteAction & "')) return false;"
                 DeleteBtn.CommandArgument = Index.ToString
 
-                EditAction = "promotion_Level.aspx?action=activation&PriceGroupID=" & Request.QueryString("PriceGroupID") & "&ChangeActivateValue=" & DataBinder.Eval(e.Row.DataItem, "ActivePermission").ToString & "&SubPriceGroupID=" & DataBinder.Eval(e.Row.DataItem, "SubPriceGroupID").ToString & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn") & ""
-                ActiveBtn.PostBackUrl = EditAction
+                ActivationUrl = "promotion_Level.aspx?action=activation&PriceGroupID=" & Request.QueryString("PriceGroupID") & "&ChangeActivateValue=" & DataBinder.Eval(e.Row.DataItem, "ActivePermission").ToString & "&SubPriceGroupID=" & DataBinder.Eval(e.Row.DataItem, "SubPriceGroupID").ToString & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn") & ""
+                ActiveBtn.PostBackUrl = ActivationUrl
 
-                If LinkID = 1 Then
+                If Activated = 1 Then
                     ActiveBtn.Text = lb4.Text
-                ElseIf LinkID = 0 Then
+                ElseIf Activated = 0 Then
                     ActiveBtn.Text = lb3.Text
                 End If
 
