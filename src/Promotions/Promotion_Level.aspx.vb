@@ -92,8 +92,6 @@ Partial Class Promotions_Promotion_Level
     Sub SetLanguage()
         'Set Default Language
         Try
-
-            Dim i As Integer = 0
             Dim xmlDOM1 As New List(Of Language_Data)
             Dim FileName As String = "Language02.xml"
             Dim mPath As String
@@ -117,11 +115,8 @@ Partial Class Promotions_Promotion_Level
 
             xmlDOM1 = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10005, 3, -1, CInt(Session("LangID")), mPath)
             'Set Lang Result Data Grid
-            Dim tRow As New TableRow
             For r As Integer = 0 To Result.Columns.Count - 1
-                Dim strng As DataControlField
-                strng = Result.Columns(r)
-                strng.HeaderText = xmlDOM1.Item(r).Lang
+                Result.Columns(r).HeaderText = xmlDOM1.Item(r).Lang
             Next
             xmlDOM1 = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10005, 1, -1, CInt(Session("LangID")), mPath)
             lb2.Text = xmlDOM1.Item(0).Lang
@@ -152,9 +147,6 @@ Partial Class Promotions_Promotion_Level
 
                 If IsDate(DataBinder.Eval(e.Row.DataItem, "PriceToDate")) Then 'ถ้าเป็นชนิดวันที่ซึ่งแสดงถึงว่า เป็นโปรโมชั่นแบบกำหนดระยะเวลา
                     Dim ToDate As Date = CType(DataBinder.Eval(e.Row.DataItem, "PriceToDate"), Date)
-
-                    Dim nowDate As Date = Now() 'วันที่ปัจจุบัน
-                    Dim prevDate As Date = nowDate.AddYears(0) 'วันเดือนปีปัจจุบัน
                     If ToDate < Today.Date Then 'check ค่าวันที่หาก น้อยกว่า วันที่ปัจจุบัน
                         Status.ForeColor = Color.Red
                         Status.Text = "Expired"
